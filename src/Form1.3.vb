@@ -32,8 +32,8 @@ Partial Public Class Form1
     ''' One connection is shared by the whole form.
     ''' </summary>
     Public Connection As New OleDb.OleDbConnection
-    Private Res As New Resource
-    Private ColIDs As New STR_COLUMN_IDS
+    Friend Res As New Resource
+    Friend ColIDs As New STR_COLUMN_IDS
     Private Filters As New STR_FILTER
     ''' <summary>
     ''' This must name the same key as RegRootShort. This form includes the hive, as GetValue

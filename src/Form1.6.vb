@@ -80,7 +80,7 @@ Partial Public Class Form1
         For Each Resource In Resources_In_Group
             Me.ComboBox_Resources.Items.Add(Resource.Name)
 
-            If Resource.Pro_ID = Res.Pro_ID Then Me.iResource.EditValue = Resource.Name
+            If Resource.Ord_ID = Res.Ord_ID And Resource.Pro_ID = Res.Pro_ID Then Me.iResource.EditValue = Resource.Name
         Next
 
     End Sub

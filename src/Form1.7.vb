@@ -41,6 +41,7 @@ Partial Public Class Form1
                 Dim nd As DevExpress.XtraTreeList.Nodes.TreeListNode
                 ' Any non-Nothing result from CheckOverlapsForNodeCellStyle counts as an overlap
                 ' for this row.
+                NodeToCheck = e.Node
                 nd = treeList.FindNode(AddressOf CheckOverlapsForNodeCellStyle)
                 If Not IsNothing(nd) Then
                     If InStr(e.Node(ColIDs.Name), fTrans(" (Überlagerung!)")) = 0 Then
@@ -196,7 +197,7 @@ Partial Public Class Form1
                 If e.Node(ColIDs.Completed) Then show_not_filtered_out = True
             End If
             If IsDate(e.Node(ColIDs.LastModification)) Then
-                If e.Node(ColIDs.LastModification) > SessionStartTime.AddMinutes(-1) Then
+                If e.Node(ColIDs.LastModification) > AppStartTime.AddMinutes(-1) Then
                     show_not_filtered_out = True
                 End If
             End If

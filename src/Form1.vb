@@ -146,24 +146,13 @@ Partial Public Class Form1
     ''' </summary>
     Public iFilter As Integer                           ' index an aktivem TreeListFilter
     Public ColUnderMouse As Integer                     ' Column-Id im PopupMenu
-    Public RegRoot As String                            ' Registry Verzeichnis
-    Public RegRootShort As String                       ' Registry Verzeichnis (in HKCU)
     Public SolreRelPath As String                          ' Registry Verzeichnis
     Public Data_Path As String                          ' Data-Directory
     Public Profile_Path_local As String                 ' für Profiles ("C:\Dokumente und Einstellungen\<user>\Anwendungsdaten\DorviLin\Profiles\" bei XP)
     Public DBName As String                             ' Name of Database-File or Catalog (if SQL or MySQL) 
     Public ConnType As Integer                          ' Connection-Type (see X_CONN_xxx)
-    ''' <summary>
-    ''' DateTime is a value type, so until assigned this holds DateTime.MinValue, not Nothing.
-    ''' </summary>
-    Public AppStartTime As DateTime                     ' Für Restart, um Window-Position zu retten
     Public StoreFilename As String                      ' Filename to save in Restart
-    Public ValuesToStore As Boolean                     ' flag that values of controls changed
     Public sRow1_last As String                         ' last Row which ShowFloatTime was called
     Public TreeList_Fill_Performing As Boolean          ' Flag zur Kontrolle einer laufenden Abbildung der Tasks
-    ''' <summary>
-    ''' Color is a structure. Until assigned, this holds Color.Empty, which is not a usable green.
-    ''' </summary>
-    Public LightGreen2 As Color
 
 End Class
