@@ -21,11 +21,11 @@ Public Class AboutBox1
         Me.LabelCompanyName.Text = info.CompanyName
         Me.TextBoxDescription.Text = info.Description
 
-        ' Close up the lines that have no value (or repeat the title, as a company name taken
-        ' from the assembly name does).
+        ' Close up the lines that have no value or only repeat the title or assembly name (the
+        ' SDK's default company name is the assembly name).
         Dim y As Integer = Me.LabelVersion.Bottom + 2
         For Each lbl As Label In New Label() {Me.LabelCopyright, Me.LabelCompanyName}
-            If lbl.Text = "" OrElse lbl.Text = title Then
+            If lbl.Text = "" OrElse lbl.Text = title OrElse lbl.Text = info.AssemblyName Then
                 lbl.Visible = False
             Else
                 lbl.Top = y

@@ -86,7 +86,7 @@ Partial Class fMessageBox
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.Size = New System.Drawing.Size(88, 26)
         Me.btnCancel.TabIndex = 5
-        Me.btnCancel.Text = "Cancel"
+        Me.btnCancel.Text = "Abbrechen"
         Me.btnCancel.UseVisualStyleBackColor = True
         Me.btnCancel.Visible = False
         '
@@ -96,7 +96,7 @@ Partial Class fMessageBox
         Me.btnYes.Name = "btnYes"
         Me.btnYes.Size = New System.Drawing.Size(88, 26)
         Me.btnYes.TabIndex = 6
-        Me.btnYes.Text = "&Yes"
+        Me.btnYes.Text = "&Ja"
         Me.btnYes.UseVisualStyleBackColor = True
         Me.btnYes.Visible = False
         '
@@ -106,7 +106,7 @@ Partial Class fMessageBox
         Me.btnNo.Name = "btnNo"
         Me.btnNo.Size = New System.Drawing.Size(88, 26)
         Me.btnNo.TabIndex = 7
-        Me.btnNo.Text = "&No"
+        Me.btnNo.Text = "&Nein"
         Me.btnNo.UseVisualStyleBackColor = True
         Me.btnNo.Visible = False
         '
@@ -116,7 +116,7 @@ Partial Class fMessageBox
         Me.btnAbort.Name = "btnAbort"
         Me.btnAbort.Size = New System.Drawing.Size(88, 26)
         Me.btnAbort.TabIndex = 8
-        Me.btnAbort.Text = "&Abort"
+        Me.btnAbort.Text = "Ab&brechen"
         Me.btnAbort.UseVisualStyleBackColor = True
         Me.btnAbort.Visible = False
         '
@@ -126,7 +126,7 @@ Partial Class fMessageBox
         Me.btnRetry.Name = "btnRetry"
         Me.btnRetry.Size = New System.Drawing.Size(88, 26)
         Me.btnRetry.TabIndex = 9
-        Me.btnRetry.Text = "&Retry"
+        Me.btnRetry.Text = "&Wiederholen"
         Me.btnRetry.UseVisualStyleBackColor = True
         Me.btnRetry.Visible = False
         '
@@ -136,7 +136,7 @@ Partial Class fMessageBox
         Me.btnIgnore.Name = "btnIgnore"
         Me.btnIgnore.Size = New System.Drawing.Size(88, 26)
         Me.btnIgnore.TabIndex = 10
-        Me.btnIgnore.Text = "&Ignore"
+        Me.btnIgnore.Text = "&Ignorieren"
         Me.btnIgnore.UseVisualStyleBackColor = True
         Me.btnIgnore.Visible = False
         '

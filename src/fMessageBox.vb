@@ -144,8 +144,11 @@ Public Class fMessageBox
         Dim contentBottom As Integer = y - Gap
         If hasIcon Then contentBottom = Math.Max(contentBottom, picIcon.Bottom)
 
-        ' The buttons in one row at the bottom right.
+        ' The buttons in one row at the bottom right, captioned in the host's language.
         Dim list As Button() = ButtonList()
+        For Each b In list
+            b.Text = fTrans(b.Text)
+        Next
         Dim rowWidth As Integer = list.Length * btnOK.Width + (list.Length - 1) * Gap
         Dim w As Integer = Math.Max(Math.Max(contentRight + Edge, rowWidth + 2 * Edge), 260)
         Dim buttonTop As Integer = contentBottom + 2 * Edge

@@ -1,0 +1,143 @@
+Imports DevExpress.Utils
+Imports DevExpress.XtraTreeList
+Imports DevExpress.XtraTreeList.Nodes
+
+''' <summary>
+''' Recording times through Form1's handlers: timer, entries, overlaps, deleting, the store file.
+''' </summary>
+Public Class RecordingTests
+
+    Private Shared Sub Enter(ByVal frm As Form1, ByVal node As TreeListNode, ByVal Column As Integer, ByVal Value As Object)
+        node.SetValue(Column, Value)
+        Raise(frm, "treeList_CellValueChanged", New CellValueChangedEventArgs(node, frm.treeList.Columns(Column), Value))
+    End Sub
+
+    Private Shared Function StoreRows(ByVal frm As Form1) As List(Of String())
+        Return (From l In File.ReadAllLines(frm.StoreFilename).Skip(2) Select l.Trim(""""c).Split({""";"""}, StringSplitOptions.None)).ToList
+    End Function
+
+    <Fact>
+    Public Sub Timer_StartsStopsAndStoresTheTime()
+        Dim frm As Form1 = StartForm()
+        Try
+            Dim c As STR_COLUMN_IDS = frm.ColIDs
+            Dim Bar As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger")
+            Dim Row As TreeListNode = Bar.Nodes(0)
+            frm.treeList.FocusedNode = Row
+            Raise(frm, "treeList_SelectImageClick", New NodeClickEventArgs(Row, Point.Empty))
+            Assert.Equal(ImageIndx.iStop, Row.ImageIndex)
+            Assert.Equal(RemoveSeconds(Now), Row(c.tBegin_act))
+            Assert.Equal(100, Row(c.Capacity))
+            ' An hour and a half later:
+            Row.SetValue(c.tBegin_act, RemoveSeconds(Now).AddMinutes(-90))
+            Raise(frm, "Timer1_Tick", EventArgs.Empty)
+            Assert.True(IsDate(Row(c.tEnd_act)))
+            Assert.Null(Row(c.Completed))
+
+            ' Closing is refused while the timer runs.
+            AnswerDialogs(DialogResult.OK)
+            frm.Close()
+            Assert.False(frm.IsDisposed)
+            Assert.Contains(fTrans("Bitte stoppen Sie zuerst den noch laufenden Timer!"), Shown)
+
+            Raise(frm, "treeList_SelectImageClick", New NodeClickEventArgs(Row, Point.Empty))
+            Assert.Equal(-1, Row.ImageIndex)
+            Assert.Equal(1, Row(c.No))
+            Assert.Equal(False, Row(c.Completed))
+            Assert.Equal({"Zeit 1", "Zeit 2"}, (From n As TreeListNode In Bar.Nodes Select CStr(n(c.Name))).ToArray)
+            Assert.Equal(ImageIndx.iStart, Bar.Nodes(1).ImageIndex)
+            Assert.Equal("keep", StoreRows(frm).Last.Last)
+            Assert.True(frm.iSaveExit.Enabled)
+        Finally
+            CloseForm(DialogResult.Yes)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Entry_GivesDurationWorkTotalsDayAndStoreRow()
+        Dim frm As Form1 = StartForm()
+        Try
+            Dim c As STR_COLUMN_IDS = frm.ColIDs
+            Dim Bar As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger")
+            Dim Row As TreeListNode = Bar.Nodes(0)
+            frm.treeList.FocusedNode = Row
+            Assert.Equal(60.0!, CSng(Row(c.Capacity)))
+            Assert.False(frm.iSaveRestart.Enabled)
+
+            ' Friday 16:00 to Monday 10:00 in real time, with the bar's capacity of 60 %.
+            Enter(frm, Row, c.tBegin_act, #3/6/2026 4:00:00 PM#)
+            Enter(frm, Row, c.tEnd_act, #3/9/2026 10:00:00 AM#)
+            Assert.Equal("2 18:00", Row(c.Duration_act))
+            Assert.Equal("39:36", Row(c.Work_act))
+            ' In working time the weekend does not count: three hours.
+            Enter(frm, Row, c.Worktime_Realtime, sWorktime)
+            Assert.Equal("0 03:00", Row(c.Duration_act))
+            Assert.Equal("01:48", Row(c.Work_act))
+            Assert.Equal("01:48", Bar(c.Work_act))
+            Assert.Equal("01:48", Bar.ParentNode(c.Work_act))
+            Assert.Equal(1.5, Math.Round(Bar(c.Work_act_div_pld), 3))
+            Assert.Equal(#3/6/2026 4:00:00 PM#, Bar.ParentNode(c.tBegin_act))
+            Assert.Equal(#3/9/2026 10:00:00 AM#, Bar.ParentNode.ParentNode(c.tEnd_act))
+            Assert.Contains("06.03.2026", From r As DataGridViewRow In frm.Lst_DurationPerDay.Rows Select CStr(r.Cells(0).Value))
+            Assert.True(frm.iSaveRestart.Enabled)
+
+            ' The store row: row id, keys, person, begin, end, capacity, work, completed %, note, modified, status.
+            Enter(frm, Row, c.Note, "Zeile 1" & vbNewLine & "Zeile 2")
+            Dim Fields() As String = StoreRows(frm).Last
+            Assert.Equal({Row.Id.ToString, "10", "1", "4", "1", "0", "101", #3/6/2026 4:00:00 PM#.ToString, #3/9/2026 10:00:00 AM#.ToString, "60", "01:48", "0", "Zeile 1|Zeile 2"}, Fields.Take(13).ToArray)
+            Assert.Equal("keep", Fields.Last)
+        Finally
+            CloseForm(DialogResult.Yes)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Overlap_IsMarkedUntilTheTimeIsMoved()
+        Dim frm As Form1 = StartForm()
+        Try
+            Dim c As STR_COLUMN_IDS = frm.ColIDs
+            Dim Earlier As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Konzept", "Abstimmung", "Anna Berger", "Zeit 1")
+            Dim Row As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger", "Zeit 1")
+            Dim Style = Sub(n As TreeListNode) Raise(frm, "treelist_NodeCellStyle", New GetCustomNodeCellStyleEventArgs(n, frm.treeList.Columns(c.Name), New AppearanceObject))
+            Enter(frm, Row, c.tBegin_act, #1/27/2026 10:00:00 AM#)
+            Enter(frm, Row, c.tEnd_act, #1/27/2026 12:00:00 PM#)
+            Style(Row)
+            Style(Earlier)
+            Assert.Equal("Zeit 1 (Überlagerung!)", Row(c.Name))
+            Assert.Equal("Zeit 1 (Überlagerung!)", Earlier(c.Name))
+            ' Beginning when the other ends is no overlap.
+            Enter(frm, Row, c.tBegin_act, #1/27/2026 11:00:00 AM#)
+            Style(Row)
+            Style(Earlier)
+            Assert.Equal("Zeit 1", Row(c.Name))
+            Assert.Equal("Zeit 1", Earlier(c.Name))
+        Finally
+            CloseForm(DialogResult.Yes)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeleteAndComplete_WriteTheirRows()
+        Dim frm As Form1 = StartForm()
+        Try
+            Dim c As STR_COLUMN_IDS = frm.ColIDs
+            Dim Bar As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Konzept", "Abstimmung", "Anna Berger")
+            frm.iAllTimes.PerformClick()
+            Bar.Nodes(0).Selected = True
+            Bar.Nodes(1).Selected = True
+            frm.iDelete.PerformClick()
+            Assert.Equal({100, 100}, {Bar.Nodes(0)(c.Level), Bar.Nodes(1)(c.Level)})
+            Assert.False(Bar.Nodes(0).Visible)
+            Assert.Equal(2, StoreRows(frm).Where(Function(f) f.Last = "delete").Count)
+            Assert.Null(Bar(c.Work_act))
+
+            Enter(frm, Bar, c.Completed, True)
+            Assert.Equal("completed", StoreRows(frm).Last.Last)
+            Assert.Equal(True, Bar.ParentNode(c.Completed))
+            Assert.False(IsCellEditable(c, frm.treeList, Bar, c.Note))
+        Finally
+            CloseForm(DialogResult.Yes)
+        End Try
+    End Sub
+
+End Class
