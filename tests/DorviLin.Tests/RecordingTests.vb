@@ -9,7 +9,7 @@ Public Class RecordingTests
 
     Private Shared Sub Enter(ByVal frm As Form1, ByVal node As TreeListNode, ByVal Column As Integer, ByVal Value As Object)
         node.SetValue(Column, Value)
-        Raise(frm, "treeList_CellValueChanged", New CellValueChangedEventArgs(node, frm.treeList.Columns(Column), Value))
+        Raise(frm, "treeList_CellValueChanged", New CellValueChangedEventArgs With {.Node = node, .Column = frm.treeList.Columns(Column), .Value = Value})
     End Sub
 
     Private Shared Function StoreRows(ByVal frm As Form1) As List(Of String())
@@ -24,7 +24,7 @@ Public Class RecordingTests
             Dim Bar As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger")
             Dim Row As TreeListNode = Bar.Nodes(0)
             frm.treeList.FocusedNode = Row
-            Raise(frm, "treeList_SelectImageClick", New NodeClickEventArgs(Row, Point.Empty))
+            Raise(frm, "treeList_SelectImageClick", New NodeClickEventArgs With {.Node = Row})
             Assert.Equal(ImageIndx.iStop, Row.ImageIndex)
             Assert.Equal(RemoveSeconds(Now), Row(c.tBegin_act))
             Assert.Equal(100, Row(c.Capacity))
@@ -40,7 +40,7 @@ Public Class RecordingTests
             Assert.False(frm.IsDisposed)
             Assert.Contains(fTrans("Bitte stoppen Sie zuerst den noch laufenden Timer!"), Shown)
 
-            Raise(frm, "treeList_SelectImageClick", New NodeClickEventArgs(Row, Point.Empty))
+            Raise(frm, "treeList_SelectImageClick", New NodeClickEventArgs With {.Node = Row})
             Assert.Equal(-1, Row.ImageIndex)
             Assert.Equal(1, Row(c.No))
             Assert.Equal(False, Row(c.Completed))

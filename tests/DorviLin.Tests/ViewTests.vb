@@ -110,7 +110,7 @@ Public Class ViewTests
         Dim Row As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger", "Zeit 1")
         Row.SetValue(frm.ColIDs.tBegin_act, #3/2/2026 8:00:00 AM#)
         Row.SetValue(frm.ColIDs.tEnd_act, #3/2/2026 9:00:00 AM#)
-        Raise(frm, "treeList_CellValueChanged", New DevExpress.XtraTreeList.CellValueChangedEventArgs(Row, frm.treeList.Columns(frm.ColIDs.tEnd_act), Row(frm.ColIDs.tEnd_act)))
+        Raise(frm, "treeList_CellValueChanged", New DevExpress.XtraTreeList.CellValueChangedEventArgs With {.Node = Row, .Column = frm.treeList.Columns(frm.ColIDs.tEnd_act), .Value = Row(frm.ColIDs.tEnd_act)})
         AnswerDialogs(DialogResult.Cancel)
         frm.iExit.PerformClick()
         Assert.False(frm.IsDisposed)
