@@ -12,6 +12,13 @@ Partial Public Class Form1
     Private NodeToCheck As TreeListNode
 
     ''' <summary>
+    ''' Sets the tool texts to the language the host keeps under RegRoot; German where it is missing.
+    ''' </summary>
+    Private Sub Init()
+        Tools.Init(My.Computer.Registry.GetValue(RegRoot & "Options", "Language", enuLanguage.German))
+    End Sub
+
+    ''' <summary>
     ''' The appearance NodeCellStyle gives the cell.
     ''' </summary>
     Private Function GetCellAppearance(ByVal tree As TreeList, ByVal node As TreeListNode, ByVal column As TreeListColumn) As AppearanceObject

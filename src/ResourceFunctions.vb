@@ -88,7 +88,6 @@ End Class
 ''' </summary>
 Public Class Calendar
     Public Property Kal_ID As Integer
-    Public Property Name As String
     Public Property Intervals As New List(Of Tuple(Of Integer, TimeSpan, TimeSpan))
     ''' <summary>The hours of the longest working day, 8 where there is none.</summary>
     Public Property HoursPerDay As Single = 8
@@ -154,11 +153,11 @@ Public Module ResourceFunctions
 
     Public Function Read_Calendars_from_DB(ByVal Connection As OleDbConnection) As List(Of Calendar)
         Dim Calendars As New List(Of Calendar)
-        Dim Reader As OleDbDataReader = Query(Connection, "SELECT Kal_ID, Bezeich, Wochentag, Von, Bis FROM Kalender ORDER BY Kal_ID, Wochentag, Von")
+        Dim Reader As OleDbDataReader = Query(Connection, "SELECT Kal_ID, Wochentag, Von, Bis FROM Kalender ORDER BY Kal_ID, Wochentag, Von")
         While Reader.Read
             Dim Cal As Calendar = Calendars.Find(Function(c) c.Kal_ID = Reader.Item("Kal_ID"))
             If Cal Is Nothing Then
-                Cal = New Calendar With {.Kal_ID = Reader.Item("Kal_ID"), .Name = Reader.Item("Bezeich")}
+                Cal = New Calendar With {.Kal_ID = Reader.Item("Kal_ID")}
                 Calendars.Add(Cal)
             End If
             Cal.Intervals.Add(Tuple.Create(CInt(Reader.Item("Wochentag")), CType(Reader.Item("Von"), TimeSpan), CType(Reader.Item("Bis"), TimeSpan)))

@@ -12,11 +12,10 @@ Public Module Tools
     Private Translations As Dictionary(Of String, String)
 
     ''' <summary>
-    ''' Reads the host's language from the registry and loads the translation table.
-    ''' A missing value leaves the texts German.
+    ''' Sets the language of the host and loads the translation table.
     ''' </summary>
-    Public Sub Init()
-        pLanguage = CInt(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\evvelin\A-Plan2016\Options", "Language", enuLanguage.German))
+    Public Sub Init(ByVal Language As enuLanguage)
+        pLanguage = Language
 
         Translations = New Dictionary(Of String, String)
         Using r As New IO.StreamReader(GetType(Tools).Assembly.GetManifestResourceStream("DorviLin.Translation.txt"), System.Text.Encoding.UTF8)

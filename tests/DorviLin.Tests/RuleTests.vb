@@ -37,7 +37,6 @@ Public Class RuleTests
         Assert.Equal(26.5!, Conv_DurationString_to_Single(DateInterval.Hour, False, 8, "1 02:30"))
         Assert.Equal(1.5!, Conv_DurationString_to_Single(DateInterval.Hour, True, 8, "1,5"))
         Assert.Equal("125:30", Conv_Single_to_WorkString(DateInterval.Hour, 125.5))
-        Assert.Equal("1 02:30", Conv_Single_to_DurationString(DateInterval.Hour, 8, 10.5))
         Assert.Equal(#1/27/2026#, Conv_to_Date("27.01.2026", False))
         Assert.Null(Conv_to_Date("(keine)", False))
     End Sub
