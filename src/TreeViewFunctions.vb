@@ -102,6 +102,7 @@ Public Module TreeViewFunctions
         Values(ColIDs.Pro_ID) = Pro_ID
         Values(ColIDs.Vor_ID) = Vor_ID
         Values(ColIDs.Dat_ID) = Dat_ID
+        Values(ColIDs.Time_ID) = 0
         Values(ColIDs.Completed) = False
         Return treeList.AppendNode(Values, Parent)
     End Function
@@ -111,7 +112,6 @@ Public Module TreeViewFunctions
     ''' </summary>
     Private Sub AppendEmptyTimeRow(ByVal treeList As TreeList, ByVal ColIDs As STR_COLUMN_IDS, ByVal Parent As TreeListNode, ByVal n As Integer, ByVal Mode As String)
         Dim row As TreeListNode = AppendRow(treeList, ColIDs, Parent, 99, fTrans("Zeit") & " " & n, Parent(ColIDs.Ord_ID), Parent(ColIDs.Pro_ID), Parent(ColIDs.Vor_ID), Parent(ColIDs.Dat_ID))
-        row.SetValue(ColIDs.Time_ID, 0)
         row.SetValue(ColIDs.Worktime_Realtime, Mode)
         row.ImageIndex = ImageIndx.iStart
         row.SelectImageIndex = ImageIndx.iStart
@@ -124,7 +124,7 @@ Public Module TreeViewFunctions
         For Each c As TreeListNode In node.Nodes
             If c(ColIDs.Level) <> 99 Then Aggregate(frm, ColIDs, c)
         Next
-        For Each Column In {ColIDs.tBegin_act, ColIDs.tEnd_act, ColIDs.Work_act, ColIDs.tBegin_pld, ColIDs.tEnd_pld, ColIDs.Work_pld, ColIDs.Work_act_div_pld, ColIDs.Completed, ColIDs.Times}
+        For Each Column In {ColIDs.tBegin_act, ColIDs.tEnd_act, ColIDs.Work_act, ColIDs.tBegin_pld, ColIDs.tEnd_pld, ColIDs.Work_pld, ColIDs.Work_act_div_pld, ColIDs.Completed, ColIDs.CompletedPercent, ColIDs.Times}
             RecalcColumn(frm, ColIDs, node, Column)
         Next
     End Sub
@@ -150,8 +150,8 @@ Public Module TreeViewFunctions
 
     ''' <summary>
     ''' Sets the value on the node where SetOnNode is True, then recomputes the column on all
-    ''' ancestors: earliest begin, latest end, summed work, work act/planned, completed, number of
-    ''' times.
+    ''' ancestors: earliest begin, latest end, summed work, work act/planned, completed, mean
+    ''' completed %, number of times.
     ''' </summary>
     Public Sub Set_Value_to_Parents(ByVal frm As Form1, ByVal ColIDs As STR_COLUMN_IDS, ByVal node As TreeListNode, ByVal Column As Integer, ByVal Value As Object, ByVal SetOnNode As Boolean)
         If SetOnNode Then node.SetValue(Column, Value)
@@ -197,6 +197,10 @@ Public Module TreeViewFunctions
                 If IsBar Then Exit Sub
                 Dim Parts As List(Of TreeListNode) = Children.FindAll(Function(c) c(ColIDs.Level) < 99)
                 node.SetValue(Column, Parts.Count > 0 AndAlso Parts.TrueForAll(Function(c) c(ColIDs.Completed) = True))
+            Case ColIDs.CompletedPercent
+                If IsBar Then Exit Sub
+                Dim Parts As List(Of TreeListNode) = Children.FindAll(Function(c) c(ColIDs.Level) < 99 And Not IsNothing(c(ColIDs.CompletedPercent)))
+                node.SetValue(Column, If(Parts.Count = 0, Nothing, Parts.Average(Function(c) CSng(c(ColIDs.CompletedPercent)))))
             Case ColIDs.Times
                 Dim n As Integer = 0
                 For Each c In Children
@@ -301,6 +305,7 @@ Public Module TreeViewFunctions
         ElseIf node(ColIDs.Level) = 98 Then
             node.SetValue(ColIDs.LastModification, Now)
             Set_Value_to_Parents(frm, ColIDs, node, ColIDs.Completed, Nothing, False)
+            Set_Value_to_Parents(frm, ColIDs, node, ColIDs.CompletedPercent, Nothing, False)
         End If
     End Sub
 

@@ -132,7 +132,9 @@ Public Class RecordingTests
             Assert.Null(Bar(c.Work_act))
 
             Enter(frm, Bar, c.Completed, True)
-            Assert.Equal("completed", StoreRows(frm).Last.Last)
+            ' The bar's row with its task's completed % (25).
+            Dim Fields() As String = StoreRows(frm).Last
+            Assert.Equal({"10", "1", "3", "1", "0", "101", "25", "completed"}, Fields.Skip(1).Take(6).Concat({Fields(11), Fields.Last}).ToArray)
             Assert.Equal(True, Bar.ParentNode(c.Completed))
             Assert.False(IsCellEditable(c, frm.treeList, Bar, c.Note))
         Finally
