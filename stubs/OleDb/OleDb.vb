@@ -14,13 +14,6 @@ Namespace System.Data.OleDb
             Me.ConnectionString = ConnectionString
         End Sub
 
-        ''' <summary>1 while open, 0 when closed (as ConnectionState.Open / Closed).</summary>
-        Public ReadOnly Property State As Integer
-            Get
-                Return If(Odbc Is Nothing, 0, CInt(Odbc.State))
-            End Get
-        End Property
-
         ''' <summary>Provider=MSDASQL (OLE DB over ODBC) is opened through ODBC; any other provider throws.</summary>
         Public Sub Open()
             Dim Provider As String = "", Rest As New List(Of String)
@@ -98,24 +91,11 @@ Namespace System.Data.OleDb
             Return Result
         End Function
 
-        Public Function ExecuteScalar() As Object
-            Using Command = Odbc()
-                Return Command.ExecuteScalar
-            End Using
-        End Function
-
-        Public Function ExecuteNonQuery() As Integer
-            Using Command = Odbc()
-                Return Command.ExecuteNonQuery
-            End Using
-        End Function
-
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 
     Public Class OleDbDataReader
-        Implements IDisposable
 
         Friend Names As New List(Of String)
         Friend Rows As New List(Of Object())
@@ -126,18 +106,6 @@ Namespace System.Data.OleDb
             Return Row < Rows.Count
         End Function
 
-        Public ReadOnly Property FieldCount As Integer
-            Get
-                Return Names.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Object
-            Get
-                Return Rows(Row)(Index)
-            End Get
-        End Property
-
         Default Public ReadOnly Property Item(ByVal Name As String) As Object
             Get
                 Dim i = Names.FindIndex(Function(n) String.Equals(n, Name, StringComparison.OrdinalIgnoreCase))
@@ -146,14 +114,7 @@ Namespace System.Data.OleDb
             End Get
         End Property
 
-        Public Function IsDBNull(ByVal Index As Integer) As Boolean
-            Return TypeOf Item(Index) Is DBNull
-        End Function
-
         Public Sub Close()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 
