@@ -250,18 +250,23 @@ Public Module ResourceFunctions
 
     ''' <summary>
     ''' One row a day with recorded times: the date, the earliest begin, the latest end and the
-    ''' day's total duration.
+    ''' day's total duration. A time that spans days gives each day its part, clipped to that day.
     ''' </summary>
     Public Sub Fill_Lst_DurationPerDay(ByVal treeList As TreeList, ByVal ColIDs As STR_COLUMN_IDS, ByVal frm As Form1)
         Dim Days As New SortedDictionary(Of Date, Object())
         For Each node In TreeViewFunctions.TimeNodes(treeList.Nodes, ColIDs)
-            Dim tBegin As Date = node(ColIDs.tBegin_act)
-            Dim Hours As Single = Conv_DurationString_to_Single(DateInterval.Hour, node(ColIDs.Worktime_Realtime) = sWorktime, frm.Res.MainCalendar.HoursPerDay, CStr(node(ColIDs.Duration_act)))
-            If Not Days.ContainsKey(tBegin.Date) Then Days(tBegin.Date) = {tBegin, node(ColIDs.tEnd_act), 0.0!}
-            Dim Day() As Object = Days(tBegin.Date)
-            If tBegin < Day(0) Then Day(0) = tBegin
-            If node(ColIDs.tEnd_act) > Day(1) Then Day(1) = node(ColIDs.tEnd_act)
-            Day(2) += Hours
+            Dim tDay As Date = CDate(node(ColIDs.tBegin_act)).Date
+            Do
+                Dim tBegin As Date = If(node(ColIDs.tBegin_act) > tDay, node(ColIDs.tBegin_act), tDay)
+                Dim tEnd As Date = If(node(ColIDs.tEnd_act) < tDay.AddDays(1), node(ColIDs.tEnd_act), tDay.AddDays(1))
+                Dim Hours As Single = If(node(ColIDs.Worktime_Realtime) = sWorktime, frm.Res.WorkingHours(tBegin, tEnd), (tEnd - tBegin).TotalHours)
+                If Not Days.ContainsKey(tDay) Then Days(tDay) = {tBegin, tEnd, 0.0!}
+                Dim Day() As Object = Days(tDay)
+                If tBegin < Day(0) Then Day(0) = tBegin
+                If tEnd > Day(1) Then Day(1) = tEnd
+                Day(2) += Hours
+                tDay = tDay.AddDays(1)
+            Loop While tDay < node(ColIDs.tEnd_act)
         Next
 
         ' The selection changes that filling brings must not switch the per-day filter on; the days

@@ -67,6 +67,7 @@ Public Module TreeViewFunctions
             bar.SetValue(ColIDs.CompletedOld, b.Completed)
             bar.SetValue(ColIDs.CompletedPercent, b.CompletedPercent)
             bar.SetValue(ColIDs.CompletedPercentOld, b.CompletedPercent)
+            bar.SetValue(ColIDs.Duration_act, "")
             AddTimes(frm, ColIDs, treeList, bar, frm.Res.ActTimes.FindAll(Function(x) x.Ord_ID = b.Ord_ID And x.Pro_ID = b.Pro_ID And x.Vor_ID = b.Vor_ID And x.Dat_ID = b.Dat_ID), Mode)
         Next
         AddTimes(frm, ColIDs, treeList, node, frm.Res.ActTimes.FindAll(Function(x) x.Ord_ID = t.Ord_ID And x.Pro_ID = t.Pro_ID And x.Vor_ID = t.Vor_ID And x.Dat_ID = 0), Mode)
@@ -176,7 +177,8 @@ Public Module TreeViewFunctions
                 If IsBar And (Column = ColIDs.tBegin_pld Or Column = ColIDs.tEnd_pld) Then Exit Sub
                 Dim Dates As List(Of Date) = (From c In Children Where IsDate(c(Column)) Select CDate(c(Column))).ToList
                 If Dates.Count = 0 Then
-                    node.SetValue(Column, Nothing)
+                    ' A bar without times keeps an empty begin and end, so that its completed row is written.
+                    node.SetValue(Column, If(IsBar, "", Nothing))
                 ElseIf Column = ColIDs.tBegin_act Or Column = ColIDs.tBegin_pld Then
                     node.SetValue(Column, Dates.Min)
                 Else
@@ -275,7 +277,7 @@ Public Module TreeViewFunctions
 
     ''' <summary>
     ''' After an entry: begin and end give the duration, begin and duration the end, the work is
-    ''' the duration times the capacity; the row is marked modified and the parents and the
+    ''' the person's working hours from begin to end times the capacity; the row is marked modified and the parents and the
     ''' per-day list follow. Column is the edited column, -1 for the tree's focused column.
     ''' </summary>
     Public Sub Calc_dependend_values_of_act_time(ByVal frm As Form1, ByVal node As TreeListNode, ByVal ColIDs As STR_COLUMN_IDS, ByVal treeList As TreeList, ByVal Column As Integer)
@@ -293,8 +295,7 @@ Public Module TreeViewFunctions
                 End If
                 If IsDate(node(ColIDs.tEnd_act)) Then
                     SetDuration(frm, ColIDs, node)
-                    Dim Hours As Single = Conv_DurationString_to_Single(DateInterval.Hour, WorkTime, HoursPerDay, node(ColIDs.Duration_act))
-                    node.SetValue(ColIDs.Work_act, Conv_Single_to_WorkString(DateInterval.Hour, Hours * node(ColIDs.Capacity) / 100))
+                    node.SetValue(ColIDs.Work_act, Conv_Single_to_WorkString(DateInterval.Hour, frm.Res.WorkingHours(tBegin, node(ColIDs.tEnd_act)) * node(ColIDs.Capacity) / 100))
                 End If
             End If
             node.SetValue(ColIDs.LastModification, Now)
@@ -310,12 +311,12 @@ Public Module TreeViewFunctions
     End Sub
 
     ''' <summary>
-    ''' Once a new time row has its begin and end, it gets its number and its task a new empty
+    ''' Once a new time row has its begin and its end or duration, it gets its number and its task a new empty
     ''' time row after it. True when that happened.
     ''' </summary>
     Public Function Add_EmptyTimeNode(ByVal node As TreeListNode, ByVal ColIDs As STR_COLUMN_IDS, ByVal treeList As TreeList, ByVal Refresh As Boolean) As Boolean
         If node(ColIDs.Level) <> 99 OrElse Not IsNothing(node(ColIDs.No)) Then Return False
-        If Not (IsDate(node(ColIDs.tBegin_act)) And IsDate(node(ColIDs.tEnd_act))) Then Return False
+        If Not (IsDate(node(ColIDs.tBegin_act)) And (IsDate(node(ColIDs.tEnd_act)) Or CStr(node(ColIDs.Duration_act)) <> "")) Then Return False
 
         Dim n As Integer = Val(Replace(node(ColIDs.Name), fTrans("Zeit"), ""))
         node.SetValue(ColIDs.No, n)

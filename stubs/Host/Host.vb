@@ -1,9 +1,14 @@
 ' Stands in for the host planning program: writes the registry as it does, starts DorviLin.exe under Mono and shows what comes back.
 Module Host
 
-    Const RegRoot As String = "Software\evvelin\A-Plan2016\"
-
     Function Main(ByVal Args() As String) As Integer
+        ' The program's own registry path, as Form1's constructor sets RegRootShort. That constructor
+        ' also starts the program, so the path is read from its code: the string loaded (ldstr, 0x72)
+        ' right before the call (0x28) of the setter.
+        Dim Ctor As Reflection.MethodBase = GetType(DorviLin.Form1).GetConstructor(Type.EmptyTypes)
+        Dim IL() As Byte = Ctor.GetMethodBody.GetILAsByteArray
+        Dim At As Integer = Enumerable.Range(0, IL.Length - 9).First(Function(i) IL(i) = &H72 AndAlso IL(i + 5) = &H28 AndAlso Ctor.Module.ResolveMethod(BitConverter.ToInt32(IL, i + 6)).Name = "set_RegRootShort")
+        Dim RegRoot As String = Ctor.Module.ResolveString(BitConverter.ToInt32(IL, At + 1))
         Dim Dir As String = AppDomain.CurrentDomain.BaseDirectory
         Dim Settings As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         For Each Line In File.ReadAllLines(Path.Combine(Dir, "host.ini")).Concat(Args)
@@ -16,7 +21,7 @@ Module Host
             ' Mono caches registry keys per process: this is a new process, so it sees what the program wrote.
             Dim TT As RegistryKey = Registry.CurrentUser.CreateSubKey(RegRoot & "TimeTracking")
             Console.WriteLine("Save=" & TT.GetValue("Save") & " SaveRestart=" & TT.GetValue("SaveRestart"))
-            Dim Store = New DirectoryInfo(Profile).GetFiles("$SolreRelTimeTracking_*").OrderBy(Function(f) f.LastWriteTime).LastOrDefault
+            Dim Store = New DirectoryInfo(Profile).GetFiles("*TimeTracking_*").OrderByDescending(Function(f) f.LastWriteTime).FirstOrDefault
             If Store IsNot Nothing Then
                 Console.WriteLine(Store.FullName & ":")
                 For Each Line In File.ReadAllLines(Store.FullName)

@@ -1,13 +1,22 @@
-Imports System.Reflection
-Imports DevExpress.XtraTreeList.Nodes
-
 ''' <summary>
 ''' Does the host's part for the tests: writes what the host writes into the registry and starts
 ''' Form1 as the program does, on the demo database that .ci/run loads.
 ''' </summary>
 Public Module Host
 
-    Public Const RegRoot As String = "HKEY_CURRENT_USER\Software\evvelin\A-Plan2016\"
+    ''' <summary>
+    ''' The program's registry path, as Form1's constructor sets RegRoot. That constructor also
+    ''' starts the program (Main reads the registry), so the path is read from its code: the
+    ''' string loaded (ldstr, 0x72) right before the call (0x28) of the property's setter.
+    ''' </summary>
+    Public ReadOnly RegRoot As String = PathSetBy("set_RegRoot")
+
+    Private Function PathSetBy(ByVal Setter As String) As String
+        Dim Ctor As MethodBase = GetType(Form1).GetConstructor(Type.EmptyTypes)
+        Dim IL() As Byte = Ctor.GetMethodBody.GetILAsByteArray
+        Dim At As Integer = Enumerable.Range(0, IL.Length - 9).First(Function(i) IL(i) = &H72 AndAlso IL(i + 5) = &H28 AndAlso Ctor.Module.ResolveMethod(BitConverter.ToInt32(IL, i + 6)).Name = Setter)
+        Return Ctor.Module.ResolveString(BitConverter.ToInt32(IL, At + 1))
+    End Function
     Public ReadOnly ProfilePath As String = Path.Combine(Path.GetTempPath(), "DorviLin.Tests")
 
     Public Sub WriteRegistry(ByVal Language As String, ByVal Master As String)
@@ -27,10 +36,11 @@ Public Module Host
     ''' <summary>
     ''' Closes a running form (answering its questions with No), deletes the settings of earlier
     ''' starts unless KeepSettings, and starts Form1's default instance until its first timer tick
-    ''' has loaded files and settings.
+    ''' has loaded files and settings. The texts of earlier dialogs are cleared.
     ''' </summary>
     Public Function StartForm(Optional ByVal KeepSettings As Boolean = False, Optional ByVal Language As String = "2", Optional ByVal Master As String = "1") As Form1
         CloseForm(DialogResult.No)
+        Shown.Clear()
         WriteRegistry(Language, Master)
         If Not KeepSettings Then
             For Each f In Directory.GetFiles(ProfilePath, "TimeTracking*.xml")
@@ -80,6 +90,12 @@ Public Module Host
     ''' </summary>
     Public Sub Raise(ByVal frm As Form1, ByVal Handler As String, ByVal e As Object)
         GetType(Form1).GetMethod(Handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {frm.treeList, e})
+    End Sub
+
+    ' A value typed into a cell of the tree.
+    Public Sub Enter(ByVal frm As Form1, ByVal node As TreeListNode, ByVal Column As Integer, ByVal Value As Object)
+        node.SetValue(Column, Value)
+        Raise(frm, "treeList_CellValueChanged", New CellValueChangedEventArgs With {.Node = node, .Column = frm.treeList.Columns(Column), .Value = Value})
     End Sub
 
     ' The row reached from the roots through the given names.

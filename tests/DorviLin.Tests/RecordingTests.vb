@@ -1,16 +1,7 @@
-Imports DevExpress.Utils
-Imports DevExpress.XtraTreeList
-Imports DevExpress.XtraTreeList.Nodes
-
 ''' <summary>
 ''' Recording times through Form1's handlers: timer, entries, overlaps, deleting, the store file.
 ''' </summary>
 Public Class RecordingTests
-
-    Private Shared Sub Enter(ByVal frm As Form1, ByVal node As TreeListNode, ByVal Column As Integer, ByVal Value As Object)
-        node.SetValue(Column, Value)
-        Raise(frm, "treeList_CellValueChanged", New CellValueChangedEventArgs With {.Node = node, .Column = frm.treeList.Columns(Column), .Value = Value})
-    End Sub
 
     Private Shared Function StoreRows(ByVal frm As Form1) As List(Of String())
         Return (From l In File.ReadAllLines(frm.StoreFilename).Skip(2) Select l.Trim(""""c).Split({""";"""}, StringSplitOptions.None)).ToList
@@ -24,14 +15,20 @@ Public Class RecordingTests
             Dim Bar As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger")
             Dim Row As TreeListNode = Bar.Nodes(0)
             frm.treeList.FocusedNode = Row
+            Dim BeforeClick As Date = RemoveSeconds(Now)
             Raise(frm, "treeList_SelectImageClick", New NodeClickEventArgs With {.Node = Row})
             Assert.Equal(ImageIndx.iStop, Row.ImageIndex)
-            Assert.Equal(RemoveSeconds(Now), Row(c.tBegin_act))
+            Assert.InRange(CDate(Row(c.tBegin_act)), BeforeClick, Now)
             Assert.Equal(100, Row(c.Capacity))
-            ' An hour and a half later:
-            Row.SetValue(c.tBegin_act, RemoveSeconds(Now).AddMinutes(-90))
+            ' An hour and a half later the tick ends the time now: real-time duration, and the
+            ' working hours in it as work (capacity 100 %).
+            Dim tBegin As Date = CDate(Row(c.tBegin_act)).AddMinutes(-90)
+            Row.SetValue(c.tBegin_act, tBegin)
             Raise(frm, "Timer1_Tick", EventArgs.Empty)
-            Assert.True(IsDate(Row(c.tEnd_act)))
+            Dim tEnd As Date = Row(c.tEnd_act)
+            Assert.InRange(tEnd, tBegin.AddMinutes(90), Now)
+            Assert.Equal(Conv_Single_to_DurationString(DateInterval.Hour, 24, (tEnd - tBegin).TotalHours), Row(c.Duration_act))
+            Assert.Equal(Conv_Single_to_WorkString(DateInterval.Hour, frm.Res.WorkingHours(tBegin, tEnd)), Row(c.Work_act))
             Assert.Null(Row(c.Completed))
 
             ' Closing is refused while the timer runs.
@@ -64,12 +61,13 @@ Public Class RecordingTests
             Assert.Equal(60.0!, CSng(Row(c.Capacity)))
             Assert.False(frm.iSaveRestart.Enabled)
 
-            ' Friday 16:00 to Monday 10:00 in real time, with the bar's capacity of 60 %.
+            ' Friday 16:00 to Monday 10:00 in real time, with the bar's capacity of 60 %: the work is
+            ' the three working hours in it times 60 %.
             Enter(frm, Row, c.tBegin_act, #3/6/2026 4:00:00 PM#)
             Enter(frm, Row, c.tEnd_act, #3/9/2026 10:00:00 AM#)
             Assert.Equal("2 18:00", Row(c.Duration_act))
-            Assert.Equal("39:36", Row(c.Work_act))
-            ' In working time the weekend does not count: three hours.
+            Assert.Equal("01:48", Row(c.Work_act))
+            ' In working time the weekend does not count in the duration either: three hours.
             Enter(frm, Row, c.Worktime_Realtime, sWorktime)
             Assert.Equal("0 03:00", Row(c.Duration_act))
             Assert.Equal("01:48", Row(c.Work_act))
@@ -86,6 +84,25 @@ Public Class RecordingTests
             Dim Fields() As String = StoreRows(frm).Last
             Assert.Equal({Row.Id.ToString, "10", "1", "4", "1", "0", "101", #3/6/2026 4:00:00 PM#.ToString, #3/9/2026 10:00:00 AM#.ToString, "60", "01:48", "0", "Zeile 1|Zeile 2"}, Fields.Take(13).ToArray)
             Assert.Equal("keep", Fields.Last)
+        Finally
+            CloseForm(DialogResult.Yes)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BeginAndDuration_GiveTheEndTheNumberAndTheNextRow()
+        Dim frm As Form1 = StartForm()
+        Try
+            Dim c As STR_COLUMN_IDS = frm.ColIDs
+            Dim Bar As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger")
+            Dim Row As TreeListNode = Bar.Nodes(0)
+            frm.treeList.FocusedNode = Row
+            Enter(frm, Row, c.tBegin_act, #3/6/2026 4:00:00 PM#)
+            Enter(frm, Row, c.Duration_act, "2 18:00")
+            Assert.Equal(#3/9/2026 10:00:00 AM#, Row(c.tEnd_act))
+            Assert.Equal({1, -1}, {Row(c.No), Row.ImageIndex})
+            Assert.Equal({"Zeit 1", "Zeit 2"}, (From n As TreeListNode In Bar.Nodes Select CStr(n(c.Name))).ToArray)
+            Assert.Equal(ImageIndx.iStart, Bar.Nodes(1).ImageIndex)
         Finally
             CloseForm(DialogResult.Yes)
         End Try
@@ -137,6 +154,22 @@ Public Class RecordingTests
             Assert.Equal({"10", "1", "3", "1", "0", "101", "25", "completed"}, Fields.Skip(1).Take(6).Concat({Fields(11), Fields.Last}).ToArray)
             Assert.Equal(True, Bar.ParentNode(c.Completed))
             Assert.False(IsCellEditable(c, frm.treeList, Bar, c.Note))
+        Finally
+            CloseForm(DialogResult.Yes)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Complete_BarWithoutTimesWritesItsRow()
+        Dim frm As Form1 = StartForm()
+        Try
+            Dim c As STR_COLUMN_IDS = frm.ColIDs
+            Dim Bar As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger")
+            Enter(frm, Bar, c.Completed, True)
+            ' Keys, empty begin and end, completed % and status.
+            Dim Fields() As String = StoreRows(frm).Last
+            Assert.Equal({"10", "1", "4", "1", "", "", "0", "completed"}, Fields.Skip(1).Take(4).Concat({Fields(7), Fields(8), Fields(11), Fields.Last}).ToArray)
+            Assert.True(frm.iSaveExit.Enabled)
         Finally
             CloseForm(DialogResult.Yes)
         End Try

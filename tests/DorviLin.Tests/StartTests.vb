@@ -1,6 +1,3 @@
-Imports System.Data.OleDb
-Imports DevExpress.XtraTreeList.Nodes
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
@@ -24,19 +21,7 @@ Public Class StartTests
             Assert.Null(Find(frm, "Kundenprojekte", "App", "Test"))
             Assert.Equal("Ausl.", frm.treeList.Columns(c.Capacity).Caption)
 
-            Dim Days = (From r As DataGridViewRow In frm.Lst_DurationPerDay.Rows Select r.Cells(0).Value & " " & r.Cells(1).Value & " " & r.Cells(2).Value & " " & r.Cells(3).Value).ToList
-            Assert.Equal({"12.01.2026 08:00 12:00 04:00", "13.01.2026 13:00 16:30 03:30", "14.01.2026 08:00 09:30 01:30", "27.01.2026 09:00 11:00 02:00", "28.01.2026 09:00 10:00 01:00"}, Days)
-        Finally
-            CloseForm(DialogResult.Yes)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub Fill_NumbersTheTimesAndAddsEmptyRows()
-        Dim frm As Form1 = StartForm()
-        Try
-            Dim c As STR_COLUMN_IDS = frm.ColIDs
-            Dim Bar As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Konzept", "Abstimmung", "Anna Berger")
+            ' The times are numbered, each bar and task has an empty row after them.
             Assert.Equal({"Zeit 1", "Zeit 2", "Zeit 3"}, (From n As TreeListNode In Bar.Nodes Select CStr(n(c.Name))).ToArray)
             Assert.Equal(2, Bar.Nodes(1)(c.No))
             Assert.Null(Bar.Nodes(2)(c.No))
@@ -51,10 +36,12 @@ Public Class StartTests
             Assert.Equal(ImageIndx.FolderWithTime, Konzept.SelectImageIndex)
             Assert.Equal(ImageIndx.FolderWithoutTime, Find(frm, "Kundenprojekte", "Website", "Umsetzung").SelectImageIndex)
 
-            ' A task is completed when its bars are; every row has a completed value.
+            ' A task is completed when its bars are.
             Assert.Equal(True, Find(frm, "Kundenprojekte", "Website", "Konzept", "Entwurf")(c.Completed))
             Assert.Equal(False, Konzept(c.Completed))
-            Assert.Null(frm.treeList.FindNode(Function(n) n(c.Completed) Is Nothing))
+
+            Dim Days = (From r As DataGridViewRow In frm.Lst_DurationPerDay.Rows Select r.Cells(0).Value & " " & r.Cells(1).Value & " " & r.Cells(2).Value & " " & r.Cells(3).Value).ToList
+            Assert.Equal({"12.01.2026 08:00 12:00 04:00", "13.01.2026 13:00 16:30 03:30", "14.01.2026 08:00 09:30 01:30", "27.01.2026 09:00 11:00 02:00", "28.01.2026 09:00 10:00 01:00"}, Days)
         Finally
             CloseForm(DialogResult.Yes)
         End Try

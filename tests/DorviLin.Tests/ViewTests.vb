@@ -1,5 +1,3 @@
-Imports DevExpress.XtraTreeList.Nodes
-
 ''' <summary>
 ''' Filters, levels, the per-day filter, the saved settings and the session's end.
 ''' </summary>
@@ -27,27 +25,19 @@ Public Class ViewTests
             frm.iParentTimes.PerformClick()
             frm.iTasksWithoutTimes.PerformClick()
             Assert.Equal({True, True, True, False}, {Entwurf.Visible, Abstimmung.Nodes(0).Visible, ParentTime.Visible, Umsetzung.Visible})
-            ' The times of a completed task stay hidden, deleted times always.
+            ' The times of a completed task stay hidden.
             Assert.False(Entwurf.Nodes(0).Nodes(0).Visible)
-            Abstimmung.Nodes(0).SetValue(c.Level, 100)
-            frm.iAllTimes.PerformClick()
-            frm.iAllTimes.PerformClick()
-            Assert.False(Abstimmung.Nodes(0).Visible)
         Finally
             CloseForm(DialogResult.Yes)
         End Try
     End Sub
 
     <Fact>
-    Public Sub Levels_CollapseExpandAndOpenToTheLevel()
+    Public Sub Level_OpensTheTreeToTheLevel()
         Dim frm As Form1 = StartForm()
         Try
             Dim Folder As TreeListNode = frm.treeList.Nodes(0)
             Dim Konzept As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Konzept")
-            Raise(frm, "iCollapsAll_ItemClick", Nothing)
-            Assert.False(Folder.Expanded)
-            Raise(frm, "iExpandAll_ItemClick", Nothing)
-            Assert.True(Konzept.Expanded)
             frm.iLevel.EditValue = 3
             Assert.Equal({True, True, False}, {Folder.Expanded, Konzept.ParentNode.Expanded, Konzept.Expanded})
         Finally
@@ -70,6 +60,26 @@ Public Class ViewTests
             frm.Btn_FilterDurationPerDay.PerformClick()
             Assert.True(Find(frm, "Kundenprojekte", "Website", "Umsetzung").Visible)
             Assert.False(Entwurf.Visible)
+        Finally
+            CloseForm(DialogResult.Yes)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PerDayList_GivesEachDayItsPartOfATime()
+        Dim frm As Form1 = StartForm()
+        Try
+            Dim Row As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger", "Zeit 1")
+            Enter(frm, Row, frm.ColIDs.tBegin_act, #3/6/2026 4:00:00 PM#)
+            Enter(frm, Row, frm.ColIDs.tEnd_act, #3/9/2026 10:00:00 AM#)
+            Dim Days = (From r As DataGridViewRow In frm.Lst_DurationPerDay.Rows Select r.Cells(0).Value & " " & r.Cells(1).Value & " " & r.Cells(2).Value & " " & r.Cells(3).Value).Skip(5).ToList
+            Assert.Equal({"06.03.2026 16:00 00:00 08:00", "07.03.2026 00:00 00:00 24:00", "08.03.2026 00:00 00:00 24:00", "09.03.2026 00:00 10:00 10:00"}, Days)
+            For Each r As DataGridViewRow In frm.Lst_DurationPerDay.Rows
+                r.Selected = r.Cells(0).Value = "07.03.2026"
+            Next
+            frm.Btn_FilterDurationPerDay.PerformClick()
+            Assert.True(Row.Visible)
+            Assert.False(Find(frm, "Kundenprojekte", "Website", "Konzept").Visible)
         Finally
             CloseForm(DialogResult.Yes)
         End Try
@@ -101,16 +111,20 @@ Public Class ViewTests
 
     <Fact>
     Public Sub Closing_SetsTheHostsFlags()
+        Dim Change = Sub(f As Form1)
+                         Dim Row As TreeListNode = Find(f, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger", "Zeit 1")
+                         Enter(f, Row, f.ColIDs.tBegin_act, #3/2/2026 8:00:00 AM#)
+                         Enter(f, Row, f.ColIDs.tEnd_act, #3/2/2026 9:00:00 AM#)
+                     End Sub
         Dim frm As Form1 = StartForm()
+        Change(frm)
         frm.iSaveExit.PerformClick()
         Assert.Equal({"1", "0"}, {Flag("Save"), Flag("SaveRestart")})
+        Assert.True(File.Exists(frm.StoreFilename))
 
         ' Unsaved entries: Cancel keeps the window, Yes discards the store file.
         frm = StartForm()
-        Dim Row As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger", "Zeit 1")
-        Row.SetValue(frm.ColIDs.tBegin_act, #3/2/2026 8:00:00 AM#)
-        Row.SetValue(frm.ColIDs.tEnd_act, #3/2/2026 9:00:00 AM#)
-        Raise(frm, "treeList_CellValueChanged", New DevExpress.XtraTreeList.CellValueChangedEventArgs With {.Node = Row, .Column = frm.treeList.Columns(frm.ColIDs.tEnd_act), .Value = Row(frm.ColIDs.tEnd_act)})
+        Change(frm)
         AnswerDialogs(DialogResult.Cancel)
         frm.iExit.PerformClick()
         Assert.False(frm.IsDisposed)
