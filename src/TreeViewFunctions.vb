@@ -277,8 +277,8 @@ Public Module TreeViewFunctions
 
     ''' <summary>
     ''' After an entry: begin and end give the duration, begin and duration the end, the work is
-    ''' the person's working hours from begin to end times the capacity; the row is marked modified and the parents and the
-    ''' per-day list follow. Column is the edited column, -1 for the tree's focused column.
+    ''' the person's working hours from begin to end times the capacity; the row is marked
+    ''' modified and the parents and the per-day list follow. Column is the edited column, -1 for the tree's focused column.
     ''' </summary>
     Public Sub Calc_dependend_values_of_act_time(ByVal frm As Form1, ByVal node As TreeListNode, ByVal ColIDs As STR_COLUMN_IDS, ByVal treeList As TreeList, ByVal Column As Integer)
         If Column = -1 And treeList.FocusedColumn IsNot Nothing Then Column = treeList.FocusedColumn.AbsoluteIndex
@@ -311,8 +311,8 @@ Public Module TreeViewFunctions
     End Sub
 
     ''' <summary>
-    ''' Once a new time row has its begin and its end or duration, it gets its number and its task a new empty
-    ''' time row after it. True when that happened.
+    ''' Once a new time row has its begin and its end or duration, it gets its number and its
+    ''' task a new empty time row after it. True when that happened.
     ''' </summary>
     Public Function Add_EmptyTimeNode(ByVal node As TreeListNode, ByVal ColIDs As STR_COLUMN_IDS, ByVal treeList As TreeList, ByVal Refresh As Boolean) As Boolean
         If node(ColIDs.Level) <> 99 OrElse Not IsNothing(node(ColIDs.No)) Then Return False
