@@ -255,10 +255,12 @@ Public Module ResourceFunctions
     Public Sub Fill_Lst_DurationPerDay(ByVal treeList As TreeList, ByVal ColIDs As STR_COLUMN_IDS, ByVal frm As Form1)
         Dim Days As New SortedDictionary(Of Date, Object())
         For Each node In TreeViewFunctions.TimeNodes(treeList.Nodes, ColIDs)
-            Dim tDay As Date = CDate(node(ColIDs.tBegin_act)).Date
+            Dim tFirst As Date = node(ColIDs.tBegin_act)
+            Dim tLast As Date = node(ColIDs.tEnd_act)
+            Dim tDay As Date = tFirst.Date
             Do
-                Dim tBegin As Date = If(node(ColIDs.tBegin_act) > tDay, node(ColIDs.tBegin_act), tDay)
-                Dim tEnd As Date = If(node(ColIDs.tEnd_act) < tDay.AddDays(1), node(ColIDs.tEnd_act), tDay.AddDays(1))
+                Dim tBegin As Date = If(tFirst > tDay, tFirst, tDay)
+                Dim tEnd As Date = If(tLast < tDay.AddDays(1), tLast, tDay.AddDays(1))
                 Dim Hours As Single = If(node(ColIDs.Worktime_Realtime) = sWorktime, frm.Res.WorkingHours(tBegin, tEnd), (tEnd - tBegin).TotalHours)
                 If Not Days.ContainsKey(tDay) Then Days(tDay) = {tBegin, tEnd, 0.0!}
                 Dim Day() As Object = Days(tDay)
@@ -266,7 +268,7 @@ Public Module ResourceFunctions
                 If tEnd > Day(1) Then Day(1) = tEnd
                 Day(2) += Hours
                 tDay = tDay.AddDays(1)
-            Loop While tDay < node(ColIDs.tEnd_act)
+            Loop While tDay < tLast
         Next
 
         ' The selection changes that filling brings must not switch the per-day filter on; the days

@@ -98,6 +98,11 @@ Public Module Host
         Raise(frm, "treeList_CellValueChanged", New CellValueChangedEventArgs With {.Node = node, .Column = frm.treeList.Columns(Column), .Value = Value})
     End Sub
 
+    ' The rows of the per-day list as "date begin end duration".
+    Public Function Days(ByVal frm As Form1) As List(Of String)
+        Return (From r As DataGridViewRow In frm.Lst_DurationPerDay.Rows Select CStr(r.Cells(0).Value & " " & r.Cells(1).Value & " " & r.Cells(2).Value & " " & r.Cells(3).Value)).ToList
+    End Function
+
     ' The row reached from the roots through the given names.
     Public Function Find(ByVal frm As Form1, ByVal ParamArray Names() As String) As TreeListNode
         Dim Nodes As Object = frm.treeList.Nodes

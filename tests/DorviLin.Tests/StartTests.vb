@@ -40,8 +40,7 @@ Public Class StartTests
             Assert.Equal(True, Find(frm, "Kundenprojekte", "Website", "Konzept", "Entwurf")(c.Completed))
             Assert.Equal(False, Konzept(c.Completed))
 
-            Dim Days = (From r As DataGridViewRow In frm.Lst_DurationPerDay.Rows Select r.Cells(0).Value & " " & r.Cells(1).Value & " " & r.Cells(2).Value & " " & r.Cells(3).Value).ToList
-            Assert.Equal({"12.01.2026 08:00 12:00 04:00", "13.01.2026 13:00 16:30 03:30", "14.01.2026 08:00 09:30 01:30", "27.01.2026 09:00 11:00 02:00", "28.01.2026 09:00 10:00 01:00"}, Days)
+            Assert.Equal({"12.01.2026 08:00 12:00 04:00", "13.01.2026 13:00 16:30 03:30", "14.01.2026 08:00 09:30 01:30", "27.01.2026 09:00 11:00 02:00", "28.01.2026 09:00 10:00 01:00"}, Days(frm))
         Finally
             CloseForm(DialogResult.Yes)
         End Try

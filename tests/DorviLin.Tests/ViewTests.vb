@@ -72,8 +72,7 @@ Public Class ViewTests
             Dim Row As TreeListNode = Find(frm, "Kundenprojekte", "Website", "Umsetzung", "Anna Berger", "Zeit 1")
             Enter(frm, Row, frm.ColIDs.tBegin_act, #3/6/2026 4:00:00 PM#)
             Enter(frm, Row, frm.ColIDs.tEnd_act, #3/9/2026 10:00:00 AM#)
-            Dim Days = (From r As DataGridViewRow In frm.Lst_DurationPerDay.Rows Select r.Cells(0).Value & " " & r.Cells(1).Value & " " & r.Cells(2).Value & " " & r.Cells(3).Value).Skip(5).ToList
-            Assert.Equal({"06.03.2026 16:00 00:00 08:00", "07.03.2026 00:00 00:00 24:00", "08.03.2026 00:00 00:00 24:00", "09.03.2026 00:00 10:00 10:00"}, Days)
+            Assert.Equal({"06.03.2026 16:00 00:00 08:00", "07.03.2026 00:00 00:00 24:00", "08.03.2026 00:00 00:00 24:00", "09.03.2026 00:00 10:00 10:00"}, Days(frm).Skip(5))
             For Each r As DataGridViewRow In frm.Lst_DurationPerDay.Rows
                 r.Selected = r.Cells(0).Value = "07.03.2026"
             Next
