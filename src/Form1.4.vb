@@ -188,6 +188,7 @@ Partial Public Class Form1
                 End Try
 
         End Select
+        If Not IsNothing(RegKey) Then RegKey.Close()
 
         ' identify the current user
         Res.ID_No = My.Computer.Registry.GetValue(RegRoot & "TimeTracking", "Res_ID_No", 0)

@@ -73,11 +73,14 @@ Partial Public Class Form1
         End If
 
         Dim u As System.IO.StreamWriter
-        ' Append mode creates the file if it does not exist. The existence check below
-        ' therefore tests the file that this writer has just opened.
-        u = New System.IO.StreamWriter(StoreFilename,
-                                       True,           ' True = Falls die Datei bereits existiert, wird angehängt
-                                       System.Text.Encoding.UTF8)
+        ' Append mode creates the file if it does not exist. Where it cannot be created (no
+        ' profile folder, no right to write), the existence check below leads to the message.
+        Try
+            u = New System.IO.StreamWriter(StoreFilename,
+                                           True,           ' True = Falls die Datei bereits existiert, wird angehängt
+                                           System.Text.Encoding.UTF8)
+        Catch
+        End Try
 
         ' Aktuelle Zeile und DB in die Datei übertragen
         ' Wichtig, da nicht die angezeigte Ressource gesichert wird, wenn an anderer Ressource Änderungen gemacht wurden,
@@ -122,9 +125,9 @@ Partial Public Class Form1
                 Dim tts As TimeTrackingProperties
                 tts = New TimeTrackingProperties
                 Dim iniFileSer As New System.Xml.Serialization.XmlSerializer(tts.GetType)
-                Dim objStreamReader As New System.IO.StreamReader(fn)
-                tts = iniFileSer.Deserialize(objStreamReader)
-                objStreamReader.Close()
+                Using objStreamReader As New System.IO.StreamReader(fn)
+                    tts = iniFileSer.Deserialize(objStreamReader)
+                End Using
 
                 'restore form sizes and position
                 If tts.WindowState = FormWindowState.Maximized Then
@@ -184,9 +187,9 @@ Partial Public Class Form1
                 Dim idar As List(Of TaskID)
                 idar = New List(Of TaskID)
                 Dim iniFileSer As New System.Xml.Serialization.XmlSerializer(idar.GetType)
-                Dim objStreamReader As New System.IO.StreamReader(fn)
-                idar = iniFileSer.Deserialize(objStreamReader)
-                objStreamReader.Close()
+                Using objStreamReader As New System.IO.StreamReader(fn)
+                    idar = iniFileSer.Deserialize(objStreamReader)
+                End Using
 
                 ' Re-expands the nodes whose IDs were saved. It runs after the expand-to-level
                 ' step so these nodes are opened on top of the level expansion instead of

@@ -48,6 +48,7 @@ Partial Public Class Form1
             End If
         End While
 
+        Reader.Close()
         Command.Dispose()
 
         ' Bearbeiter
@@ -72,6 +73,7 @@ Partial Public Class Form1
             End If
         End While
 
+        Reader_Res.Close()
         Command_Res.Dispose()
 
         ' Ressourcen in der Combobox hinzufügen
@@ -314,19 +316,18 @@ Partial Public Class Form1
                 ' is stamped, and the store written next carries that state.
                 node.SetValue(Me.ColIDs.Level, 100)
                 node.SetValue(Me.ColIDs.LastModification, Now)
-                ' Only the last marked node is kept. Parent begin, end and work values are
-                ' recalculated starting from that node.
-                node_completion_change = node
             Next
 
             TreeViewFunctions.StoreValues(Me.StoreFilename, Me.treeList, Me.ColIDs, Me.Res)
 
-            If Not IsNothing(node_completion_change) Then
+            ' Parent begin, end and work values are recalculated from each marked node, as the
+            ' marked nodes may belong to different tasks.
+            For Each node_completion_change In NodesToDelete
                 TreeViewFunctions.Set_Value_to_Parents(Me, Me.ColIDs, node_completion_change, Me.ColIDs.tBegin_act, Nothing, False)
                 TreeViewFunctions.Set_Value_to_Parents(Me, Me.ColIDs, node_completion_change, Me.ColIDs.tEnd_act, Nothing, False)
                 TreeViewFunctions.Set_Value_to_Parents(Me, Me.ColIDs, node_completion_change, Me.ColIDs.Work_act, Nothing, False)
                 TreeViewFunctions.Set_Value_to_Parents(Me, Me.ColIDs, node_completion_change, Me.ColIDs.Work_act_div_pld, Nothing, False)
-            End If
+            Next
 
             ResourceFunctions.Fill_Lst_DurationPerDay(Me.treeList, Me.ColIDs, Me)
 

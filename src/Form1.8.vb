@@ -215,8 +215,9 @@ Partial Public Class Form1
                                 If CompletedPerc_from_Parent Then myComplPercStr = node(_ColIDs.CompletedPercent).ToString Else myComplPercStr = node.ParentNode(_ColIDs.CompletedPercent).ToString
 
                                 ' Line breaks in the note become "|" so that each record stays on
-                                ' one line of the file.
-                                Dim oldNote As String = Replace(node(_ColIDs.Note).ToString, vbNewLine, "|")
+                                ' one line of the file, and a quote is doubled so that the note
+                                ' stays one quoted field.
+                                Dim oldNote As String = Replace(Replace(node(_ColIDs.Note).ToString, vbNewLine, "|"), """", """""")
                                 Dim Capacity As String = "100"
                                 ' A DBNull capacity is written as "100".
                                 If Not IsDBNull(node(_ColIDs.Capacity)) Then Capacity = (node(_ColIDs.Capacity)).ToString

@@ -4,7 +4,13 @@
 Public Class RecordingTests
 
     Private Shared Function StoreRows(ByVal frm As Form1) As List(Of String())
-        Return (From l In File.ReadAllLines(frm.StoreFilename).Skip(2) Select l.Trim(""""c).Split({""";"""}, StringSplitOptions.None)).ToList
+        Dim Rows As New List(Of String())
+        Using Parser As New FileIO.TextFieldParser(frm.StoreFilename) With {.Delimiters = {";"}, .HasFieldsEnclosedInQuotes = True}
+            Do Until Parser.EndOfData
+                Rows.Add(Parser.ReadFields)
+            Loop
+        End Using
+        Return Rows.Skip(2).ToList
     End Function
 
     <Fact>
@@ -80,9 +86,9 @@ Public Class RecordingTests
             Assert.True(frm.iSaveRestart.Enabled)
 
             ' The store row: row id, keys, person, begin, end, capacity, work, completed %, note, modified, status.
-            Enter(frm, Row, c.Note, "Zeile 1" & vbNewLine & "Zeile 2")
+            Enter(frm, Row, c.Note, "Zeile ""1"";" & vbNewLine & "Zeile 2")
             Dim Fields() As String = StoreRows(frm).Last
-            Assert.Equal({Row.Id.ToString, "10", "1", "4", "1", "0", "101", #3/6/2026 4:00:00 PM#.ToString, #3/9/2026 10:00:00 AM#.ToString, "60", "01:48", "0", "Zeile 1|Zeile 2"}, Fields.Take(13).ToArray)
+            Assert.Equal({Row.Id.ToString, "10", "1", "4", "1", "0", "101", #3/6/2026 4:00:00 PM#.ToString, #3/9/2026 10:00:00 AM#.ToString, "60", "01:48", "0", "Zeile ""1"";|Zeile 2"}, Fields.Take(13).ToArray)
             Assert.Equal("keep", Fields.Last)
         Finally
             CloseForm(DialogResult.Yes)
