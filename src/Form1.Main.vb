@@ -108,8 +108,8 @@ Partial Public Class Form1
         Data_Path = My.Computer.Registry.GetValue(RegRoot & "Files", "Data_Path", "")
         DBName = My.Computer.Registry.GetValue(RegRoot & "Files", "File", "")
         Profile_Path_local = My.Computer.Registry.GetValue(RegRoot & "Files", "Profile_Path_local", "")
-        ' A missing ConnType falls back to 2, the local Access/Jet database.
-        ConnType = My.Computer.Registry.GetValue(RegRoot & "Files", "ConnType", 2)
+        ' A missing ConnType falls back to X_CONN_JET, the local Access/Jet database.
+        ConnType = My.Computer.Registry.GetValue(RegRoot & "Files", "ConnType", X_CONN_JET)
 
         Dim MySQLDBaseName As String = ""
         Dim MySQLServerName As String = ""
@@ -121,13 +121,13 @@ Partial Public Class Form1
 
         Select Case ConnType
 
-            Case 2
+            Case X_CONN_JET
                 ' The registry holds the database name without its extension. From here on DBName
                 ' includes ".apl", and the error messages below show that full name.
                 DBName = DBName & ".apl"
                 Connection.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Data_Path & "\" & DBName & ";Persist Security Info=True"
 
-            Case 1
+            Case X_CONN_SQL
                 MySQLDBaseName = My.Computer.Registry.GetValue(RegRoot & "Files", "ServerDBName", "")
                 MySQLServerName = My.Computer.Registry.GetValue(RegRoot & "Files", "ServerName", "")
                 MySQLServerUID = My.Computer.Registry.GetValue(RegRoot & "Files", "ServerUID", "")
@@ -153,7 +153,7 @@ Partial Public Class Form1
                 Catch
                 End Try
 
-            Case 3
+            Case X_CONN_MYSQL
                 MySQLDBaseName = My.Computer.Registry.GetValue(RegRoot & "Files", "ServerDBName", "")
                 MySQLServerName = My.Computer.Registry.GetValue(RegRoot & "Files", "ServerName", "")
                 MySQLServerUID = My.Computer.Registry.GetValue(RegRoot & "Files", "ServerUID", "")
@@ -181,7 +181,7 @@ Partial Public Class Form1
                 If Len(MySQLDBaseName) Then Connection.ConnectionString = Connection.ConnectionString & ";database=" & MySQLDBaseName
                 Connection.ConnectionString = Connection.ConnectionString & ";UID=" & MySQLServerUID & ";PWD=" & MySQLServerPWD & ";Option=16387"
                 Try
-                    ' Same password removal as for SQL Server. Only connection types 1 and 3 do
+                    ' Same password removal as for SQL Server. Only X_CONN_SQL and X_CONN_MYSQL do
                     ' this; the Access path never touches the PW value.
                     RegKey.DeleteValue("PW")
                 Catch
@@ -204,9 +204,9 @@ Partial Public Class Form1
             ' Access errors name the database file path. Server errors name only the database
             ' name, which may be empty.
             Select Case ConnType
-                Case 2
+                Case X_CONN_JET
                     MessageBoxEx.Show(fTrans("Fehler beim Öffnen"), fTrans("Die Datenbank") & " '" & Data_Path & "\" & DBName & "' " & fTrans("konnte nicht geöffnet werden!"), fTrans("Fehler: ") & Ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 9999, "", False)
-                Case 1, 3
+                Case X_CONN_SQL, X_CONN_MYSQL
                     MessageBoxEx.Show(fTrans("Fehler beim Öffnen"), fTrans("Die Datenbank") & " '" & MySQLDBaseName & "' " & fTrans("konnte nicht geöffnet werden!"), fTrans("Fehler: ") & Ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 9999, "", False)
             End Select
 
@@ -259,10 +259,10 @@ Partial Public Class Form1
             ' Any failure while loading or filling ends the program. Nothing is shown partially
             ' filled.
             Select Case ConnType
-                Case 2
+                Case X_CONN_JET
                     MessageBoxEx.Show(fTrans("Fehler beim Öffnen"), fTrans("Beim Öffnen der Datenbank '") & Data_Path & "\" & DBName & fTrans("' ist ein Fehler aufgetreten!"), fTrans("Fehler: ") & Ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 9999, "", False)
                     Environment.Exit(0)
-                Case 1, 3
+                Case X_CONN_SQL, X_CONN_MYSQL
                     MessageBoxEx.Show(fTrans("Fehler beim Öffnen"), fTrans("Beim Öffnen der Datenbank '") & MySQLDBaseName & fTrans("' ist ein Fehler aufgetreten!"), fTrans("Fehler: ") & Ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 9999, "", False)
                     Environment.Exit(0)
             End Select

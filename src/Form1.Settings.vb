@@ -33,7 +33,7 @@ Partial Public Class Form1
     Private Sub Init_Files_and_Settings(ByRef TopVisibleNodeIndex_last As Integer)
 
         'Dateiname zum Speichern von temporären Daten mit User und Datum 
-        Dim ProfilePath As Object = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\evvelin\A-Plan2016\Files",
+        Dim ProfilePath As Object = My.Computer.Registry.GetValue(RegRoot & "Files",
                                                                   "Profile_Path_local",
                                                                   "")
 
@@ -51,7 +51,7 @@ Partial Public Class Form1
         ' second gets the same name and appends to the same file.
         StoreFilename = ProfilePath & "\" & "$SolreRelTimeTracking_" & datetimestr
 
-        SolreRelPath = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\evvelin\A-Plan2016\App Path",
+        SolreRelPath = My.Computer.Registry.GetValue(RegRoot & "App Path",
                                                   "",
                                                   "")
 

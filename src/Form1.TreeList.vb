@@ -83,7 +83,7 @@ Partial Public Class Form1
         End If
 
         'Activated
-        If e.Node.ImageIndex = 2 Then
+        If e.Node.ImageIndex = ImageIndx.iStop Then
             e.Appearance.ForeColor = Color.Black
             e.Appearance.BackColor = Color.MistyRose
         End If
@@ -257,7 +257,7 @@ Partial Public Class Form1
             End If
 
             'Activated
-            If e.Node.ImageIndex = 2 Then
+            If e.Node.ImageIndex = ImageIndx.iStop Then
                 show_not_filtered_out = True
             End If
 
@@ -325,18 +325,18 @@ Partial Public Class Form1
                 End If
             End If
         ElseIf hInfo.HitInfoType = HitInfoType.SelectImage Then
-            ' Image index 1 starts and 2 stops a timer; 4 and 3 mark tasks with and without
-            ' recorded times.
-            If hInfo.Node.SelectImageIndex = 1 Then
+            ' The start and stop pictures start and stop a timer; the folder pictures mark tasks
+            ' with and without recorded times.
+            If hInfo.Node.SelectImageIndex = ImageIndx.iStart Then
                 ToolTipTxt = fTrans("Zeitmessung starten")
                 showToolTip = True
-            ElseIf hInfo.Node.SelectImageIndex = 2 Then
+            ElseIf hInfo.Node.SelectImageIndex = ImageIndx.iStop Then
                 ToolTipTxt = fTrans("Zeitmessung stoppen")
                 showToolTip = True
-            ElseIf hInfo.Node.SelectImageIndex = 4 Then
+            ElseIf hInfo.Node.SelectImageIndex = ImageIndx.FolderWithTime Then
                 ToolTipTxt = fTrans("Vorgang mit erfassten Zeiten")
                 showToolTip = True
-            ElseIf hInfo.Node.SelectImageIndex = 3 Then
+            ElseIf hInfo.Node.SelectImageIndex = ImageIndx.FolderWithoutTime Then
                 ToolTipTxt = fTrans("Vorgang ohne erfasste Zeiten")
                 showToolTip = True
             End If
@@ -396,7 +396,7 @@ Partial Public Class Form1
         If treeList.FocusedNode Is Nothing Then Exit Sub
 
         'Start timer:
-        If treeList.FocusedNode.ImageIndex = 1 Then
+        If treeList.FocusedNode.ImageIndex = ImageIndx.iStart Then
             ' Only one timer may run: an already running one is stopped and saved before the new
             ' one starts.
             nd = treeList.FindNode(AddressOf GetRunningTimeNode)
@@ -411,8 +411,8 @@ Partial Public Class Form1
                 End If
             End If
 
-            treeList.FocusedNode.ImageIndex = 2
-            treeList.FocusedNode.SelectImageIndex = 2
+            treeList.FocusedNode.ImageIndex = ImageIndx.iStop
+            treeList.FocusedNode.SelectImageIndex = ImageIndx.iStop
             ' The timer works in real time only, so any other calculation mode is switched to real
             ' time.
             If treeList.FocusedNode(ColIDs.Worktime_Realtime) <> sRealtime Then
@@ -438,7 +438,7 @@ Partial Public Class Form1
         End If
 
         'Stop timer:
-        If treeList.FocusedNode.ImageIndex = 2 Then
+        If treeList.FocusedNode.ImageIndex = ImageIndx.iStop Then
             ' The flag is cleared before Add_EmptyTimeNode runs.
             TimerIsRunning = False
             If Add_EmptyTimeNode(treeList.FocusedNode, ColIDs, treeList, False) Then
