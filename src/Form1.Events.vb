@@ -35,8 +35,8 @@ Partial Public Class Form1
             If Not IsDBNull(Reader.Item("Ord_ID")) Then
                 Dim ResourceGroup As New ResourceGroup
 
-                ResourceGroup.Name = CType(Reader.Item("Bezeich"), String)
-                ResourceGroup.Ord_ID = CType(Reader.Item("Ord_ID"), Integer)
+                ResourceGroup.Name = Reader.Item("Bezeich")
+                ResourceGroup.Ord_ID = Reader.Item("Ord_ID")
                 Me.ResourceGroups.Add(ResourceGroup)
 
                 Me.ComboBox_Groups.Items.Add(ResourceGroup.Name)
@@ -65,10 +65,10 @@ Partial Public Class Form1
             If Not IsDBNull(Reader_Res.Item("Ord_ID")) Then
                 Dim Resource As New Resource
 
-                Resource.Name = CType(Reader_Res.Item("Bezeich"), String)
-                Resource.Ord_ID = CType(Reader_Res.Item("Ord_ID"), Integer)
-                Resource.Pro_ID = CType(Reader_Res.Item("Pro_ID"), Integer)
-                Resource.ID_No = CType(Reader_Res.Item("ID_Nr"), String)
+                Resource.Name = Reader_Res.Item("Bezeich")
+                Resource.Ord_ID = Reader_Res.Item("Ord_ID")
+                Resource.Pro_ID = Reader_Res.Item("Pro_ID")
+                Resource.ID_No = Reader_Res.Item("ID_Nr")
                 Me.Resources.Add(Resource)
             End If
         End While
@@ -77,9 +77,7 @@ Partial Public Class Form1
         Command_Res.Dispose()
 
         ' Ressourcen in der Combobox hinzufügen
-        Dim Resources_In_Group = From Res In Me.Resources Where True
-
-        For Each Resource In Resources_In_Group
+        For Each Resource In Me.Resources
             Me.ComboBox_Resources.Items.Add(Resource.Name)
 
             If Resource.Ord_ID = Res.Ord_ID And Resource.Pro_ID = Res.Pro_ID Then Me.iResource.EditValue = Resource.Name

@@ -75,8 +75,7 @@ Partial Public Class Form1
             ' states can be matched after the tree is rebuilt.
             If (node(_ColIDs.Level) < 99) Then
                 If (node.Expanded) Then
-                    Dim oNewTaskID As New TaskID(CInt(node(_ColIDs.Ord_ID)), CInt(node(_ColIDs.Pro_ID)), CInt(node(_ColIDs.Vor_ID)), CInt(node(_ColIDs.Dat_ID)))
-                    Call _TaskIDs.Add(oNewTaskID)
+                    _TaskIDs.Add(New TaskID(node(_ColIDs.Ord_ID), node(_ColIDs.Pro_ID), node(_ColIDs.Vor_ID), node(_ColIDs.Dat_ID)))
                 End If
             End If
         End Sub
@@ -94,7 +93,7 @@ Partial Public Class Form1
 
         ' called for each node in the tree is being iterated
         Public Overrides Sub Execute(ByVal node As DevExpress.XtraTreeList.Nodes.TreeListNode)
-            If (CStr(node(_ColIDs.Level)) < 99) Then
+            If (node(_ColIDs.Level) < 99) Then
                 ' check if value is in _TaskIDs
                 Dim i As TaskID = _TaskIDs.Find(Function(x) x.Ord_ID = node(_ColIDs.Ord_ID) And x.Pro_ID = node(_ColIDs.Pro_ID) And x.Vor_ID = node(_ColIDs.Vor_ID) And x.Dat_ID = node(_ColIDs.Dat_ID))
                 If Not IsNothing(i) Then

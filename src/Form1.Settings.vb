@@ -96,7 +96,7 @@ Partial Public Class Form1
         Else
             ' Wenn sich Datei weder anlegen noch öffnen lässt, kann das Programm nicht ausgeführt werden ==> Abbruch			
             MessageBoxEx.Show(Tools.fTrans("Fehler bei temporärer Datei"),
-                              Tools.fTrans("Die Datei") + " '" + StoreFilename.ToString + "' " + Tools.fTrans("konnte nicht angelegt werden!"),
+                              Tools.fTrans("Die Datei") + " '" + StoreFilename + "' " + Tools.fTrans("konnte nicht angelegt werden!"),
                               "",
                               MessageBoxButtons.OK, MessageBoxIcon.Error,
                               MessageBoxDefaultButton.Button1, 9999, "", False)

@@ -16,7 +16,7 @@ Partial Public Class Form1
         If e.Column.AbsoluteIndex > treeList.Columns.Count - 1 Then Exit Sub
 
         'Cell Style
-        Dim nLevel As Integer = CInt(e.Node(ColIDs.Level))
+        Dim nLevel As Integer = e.Node(ColIDs.Level)
         ' Level values: 1, 2, 3 to 90, 98 and 99 each get their own look. Later blocks in this
         ' handler may overwrite these colors, so their order decides the result.
         If nLevel = 1 Then
@@ -135,9 +135,6 @@ Partial Public Class Form1
 
 
     Private Sub treeList_BeforeFocusNode(ByVal sender As Object, ByVal e As DevExpress.XtraTreeList.BeforeFocusNodeEventArgs) Handles treeList.BeforeFocusNode
-        Dim nd As DevExpress.XtraTreeList.Nodes.TreeListNode
-        nd = e.Node
-
         'Verhindert, dass während eines laufenden Timers Daten in der Tabelle editiert werden können.
 
         Static timeStampLastMsg As Decimal
@@ -167,7 +164,7 @@ Partial Public Class Form1
         Else
             ' Without a running timer, the column's edit permission is recomputed for the row
             ' about to be focused.
-            treeList.Columns(ColUnderMouse).OptionsColumn.AllowEdit = IsCellEditable(ColIDs, treeList, nd, ColUnderMouse)
+            treeList.Columns(ColUnderMouse).OptionsColumn.AllowEdit = IsCellEditable(ColIDs, treeList, e.Node, ColUnderMouse)
         End If
 
 
@@ -242,7 +239,7 @@ Partial Public Class Form1
                             ' The time number is read from the name after removing the translated
                             ' "Zeit". Val gives 0 for text that does not start with a number.
                             timeNumber = Val(Replace(nd(ColIDs.Name), fTrans("Zeit"), ""))
-                            If timeNumber > maxval Then maxval = CInt(timeNumber)
+                            If timeNumber > maxval Then maxval = timeNumber
                         Next
 
                         ' Only the two highest numbers stay visible. Example: with times 1 to 7,
@@ -311,14 +308,9 @@ Partial Public Class Form1
                 showToolTip = True
             ElseIf ColUnderMouse = ColIDs.CompletedPercent Then
                 'Attrib.
-                Dim coloravap As DevExpress.Utils.AppearanceObject
-                coloravap = GetCellAppearance(treeList, hInfo.Node, treeList.Columns(ColIDs.CompletedPercent))
-                Dim BC As Color
-                BC = coloravap.BackColor
-
                 ' The tooltip depends on the painted color, so it appears only where the green
                 ' highlight was not overwritten.
-                If BC = LightGreen2 Then
+                If GetCellAppearance(treeList, hInfo.Node, treeList.Columns(ColIDs.CompletedPercent)).BackColor = LightGreen2 Then
                     ToolTipTxt = fTrans("Erledigungsumfang mit grünem Hintergrund, wenn er dem") & vbCrLf
                     ToolTipTxt = ToolTipTxt & fTrans("Verhältnis des Ist- zum geplanten Aufwand entspricht.")
                     showToolTip = True
@@ -459,7 +451,7 @@ Partial Public Class Form1
 
         ' Check whether the pointer is over a TreeList and within the cell region.
         If TypeOf (e.SelectedControl) Is DevExpress.XtraTreeList.TreeList Then
-            Dim tree As DevExpress.XtraTreeList.TreeList = CType(e.SelectedControl, DevExpress.XtraTreeList.TreeList)
+            Dim tree As DevExpress.XtraTreeList.TreeList = e.SelectedControl
 
             ' Calculate hit info.
             Dim hi As DevExpress.XtraTreeList.TreeListHitInfo = tree.CalcHitInfo(e.ControlMousePosition)
