@@ -370,8 +370,8 @@ Partial Public Class Form1
     Private Sub iGroup_EditValueChanged(sender As Object, e As EventArgs) Handles iGroup.EditValueChanged
 
         ' Groups are matched by display name, so with duplicate names the first one loaded wins.
-        Dim ElementAt0 = Function(ResGroup As ResourceGroup) ResGroup.Name.Equals(iGroup.EditValue)
-        Dim ResourceGroups_List = From Res_Group In Me.ResourceGroups Where ElementAt0(Res_Group)
+        Dim IsSelectedGroup = Function(ResGroup As ResourceGroup) ResGroup.Name.Equals(iGroup.EditValue)
+        Dim ResourceGroups_List = From Res_Group In Me.ResourceGroups Where IsSelectedGroup(Res_Group)
 
         If Not IsNothing(ResourceGroups_List(0)) Then
             ' The current person's group changes as soon as a group is picked, before a person is
@@ -413,9 +413,9 @@ Partial Public Class Form1
     Private Sub iRestart_ItemClick(sender As Object, e As ItemClickEventArgs) Handles iRestart.ItemClick
 
         ' Bearbeiter wechseln
-        Dim SelRes_Id_No = Function(Res As Resource) Res.Name.Equals(Me.iResource.EditValue)
+        Dim IsSelectedResource = Function(Res As Resource) Res.Name.Equals(Me.iResource.EditValue)
         ' People are matched by display name, so with duplicate names the first one loaded wins.
-        Dim Resources_List = From Res In Me.Resources Where SelRes_Id_No(Res)
+        Dim Resources_List = From Res In Me.Resources Where IsSelectedResource(Res)
 
         If Not IsNothing(Resources_List(0)) Then
 

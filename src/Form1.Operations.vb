@@ -216,7 +216,7 @@ Partial Public Class Form1
                                 ' Line breaks in the note become "|" so that each record stays on
                                 ' one line of the file, and a quote is doubled so that the note
                                 ' stays one quoted field.
-                                Dim oldNote As String = Replace(Replace(node(_ColIDs.Note).ToString, vbNewLine, "|"), """", """""")
+                                Dim Note As String = Replace(Replace(node(_ColIDs.Note).ToString, vbNewLine, "|"), """", """""")
                                 Dim Capacity As String = "100"
                                 ' A DBNull capacity is written as "100".
                                 If Not IsDBNull(node(_ColIDs.Capacity)) Then Capacity = (node(_ColIDs.Capacity)).ToString
@@ -234,7 +234,7 @@ Partial Public Class Form1
                                                             & """" & Capacity & """" & ";" _
                                                             & """" & Work_actString & """" & ";" _
                                                             & """" & myComplPercStr & """" & ";" _
-                                                            & """" & oldNote & """" & ";" _
+                                                            & """" & Note & """" & ";" _
                                                             & """"
                                 Dim sRow As String = sRow1 & (node(_ColIDs.LastModification)).ToString & """" & ";" _
                                                                  & """" & status & """" & vbNewLine

@@ -3,11 +3,11 @@ Module Host
 
     Function Main(ByVal Args() As String) As Integer
         ' The program's own registry path, as Form1's constructor sets RegRootShort. That constructor
-        ' also starts the program, so the path is read from its code: the string loaded (ldstr, 0x72)
-        ' right before the call (0x28) of the setter.
+        ' also starts the program, so the path is read from its code: the string loaded (Ldstr)
+        ' right before the Call of the setter.
         Dim Ctor As Reflection.MethodBase = GetType(DorviLin.Form1).GetConstructor(Type.EmptyTypes)
         Dim IL() As Byte = Ctor.GetMethodBody.GetILAsByteArray
-        Dim At As Integer = Enumerable.Range(0, IL.Length - 9).First(Function(i) IL(i) = &H72 AndAlso IL(i + 5) = &H28 AndAlso Ctor.Module.ResolveMethod(BitConverter.ToInt32(IL, i + 6)).Name = "set_RegRootShort")
+        Dim At As Integer = Enumerable.Range(0, IL.Length - 9).First(Function(i) IL(i) = Reflection.Emit.OpCodes.Ldstr.Value AndAlso IL(i + 5) = Reflection.Emit.OpCodes.Call.Value AndAlso Ctor.Module.ResolveMethod(BitConverter.ToInt32(IL, i + 6)).Name = "set_RegRootShort")
         Dim RegRoot As String = Ctor.Module.ResolveString(BitConverter.ToInt32(IL, At + 1))
         Dim Dir As String = AppDomain.CurrentDomain.BaseDirectory
         Dim Settings As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)

@@ -7,14 +7,14 @@ Public Module Host
     ''' <summary>
     ''' The program's registry path, as Form1's constructor sets RegRoot. That constructor also
     ''' starts the program (Main reads the registry), so the path is read from its code: the
-    ''' string loaded (ldstr, 0x72) right before the call (0x28) of the property's setter.
+    ''' string loaded (Ldstr) right before the Call of the property's setter.
     ''' </summary>
     Public ReadOnly RegRoot As String = PathSetBy("set_RegRoot")
 
     Private Function PathSetBy(ByVal Setter As String) As String
         Dim Ctor As MethodBase = GetType(Form1).GetConstructor(Type.EmptyTypes)
         Dim IL() As Byte = Ctor.GetMethodBody.GetILAsByteArray
-        Dim At As Integer = Enumerable.Range(0, IL.Length - 9).First(Function(i) IL(i) = &H72 AndAlso IL(i + 5) = &H28 AndAlso Ctor.Module.ResolveMethod(BitConverter.ToInt32(IL, i + 6)).Name = Setter)
+        Dim At As Integer = Enumerable.Range(0, IL.Length - 9).First(Function(i) IL(i) = Emit.OpCodes.Ldstr.Value AndAlso IL(i + 5) = Emit.OpCodes.Call.Value AndAlso Ctor.Module.ResolveMethod(BitConverter.ToInt32(IL, i + 6)).Name = Setter)
         Return Ctor.Module.ResolveString(BitConverter.ToInt32(IL, At + 1))
     End Function
     Public ReadOnly ProfilePath As String = Path.Combine(Path.GetTempPath(), "DorviLin.Tests")
