@@ -145,9 +145,9 @@ Public Module ResourceFunctions
     ''' True where the database holds the person (Kennung 200 in Projekte); then its name is kept.
     ''' </summary>
     Public Function Check_Existence_of_Res(ByVal Res As Resource, ByVal Connection As OleDbConnection) As Boolean
-        Dim Reader As OleDbDataReader = Query(Connection, "SELECT Bezeich FROM Projekte WHERE Kennung = 200 AND ID_Nr = ?", CStr(Res.ID_No))
+        Dim Reader As OleDbDataReader = Query(Connection, "SELECT Bezeich FROM Projekte WHERE Kennung = 200 AND ID_Nr = ?", Res.ID_No)
         Check_Existence_of_Res = Reader.Read
-        If Check_Existence_of_Res Then Res.Name = CStr(Reader.Item("Bezeich"))
+        If Check_Existence_of_Res Then Res.Name = Reader.Item("Bezeich")
         Reader.Close()
     End Function
 
@@ -213,7 +213,7 @@ Public Module ResourceFunctions
 
     Public Function Read_Absences_from_DB(ByVal Res As Resource, ByVal Connection As OleDbConnection) As List(Of Absence)
         Dim Absences As New List(Of Absence)
-        Dim Reader As OleDbDataReader = Query(Connection, "SELECT Beginn, Ende FROM tblAbsence WHERE ID_Nr = ?", CStr(Res.ID_No))
+        Dim Reader As OleDbDataReader = Query(Connection, "SELECT Beginn, Ende FROM tblAbsence WHERE ID_Nr = ?", Res.ID_No)
         While Reader.Read
             Absences.Add(New Absence With {.tBegin = Reader.Item("Beginn"), .tEnd = Reader.Item("Ende")})
         End While
@@ -225,7 +225,7 @@ Public Module ResourceFunctions
     ''' The person's recorded times, in the order of their begin.
     ''' </summary>
     Public Sub Add_actTimes_to_Res(ByVal Res As Resource, ByVal Connection As OleDbConnection)
-        Dim Reader As OleDbDataReader = Query(Connection, "SELECT Time_ID, Ord_ID, Pro_ID, Vor_ID, Dat_ID, Beginn, Ende, Auslastung, Aufwand, Notiz FROM Zeiten WHERE ID_Nr = ? ORDER BY Beginn", CStr(Res.ID_No))
+        Dim Reader As OleDbDataReader = Query(Connection, "SELECT Time_ID, Ord_ID, Pro_ID, Vor_ID, Dat_ID, Beginn, Ende, Auslastung, Aufwand, Notiz FROM Zeiten WHERE ID_Nr = ? ORDER BY Beginn", Res.ID_No)
         While Reader.Read
             Res.ActTimes.Add(New TaskBar With {.Time_ID = Reader.Item("Time_ID"), .Ord_ID = Reader.Item("Ord_ID"), .Pro_ID = Reader.Item("Pro_ID"), .Vor_ID = Reader.Item("Vor_ID"),
                                                .Dat_ID = Reader.Item("Dat_ID"), .ID_No = Res.ID_No, .tBegin = Reader.Item("Beginn"), .tEnd = Reader.Item("Ende"),
@@ -238,7 +238,7 @@ Public Module ResourceFunctions
     ''' The person's working times: the person's calendar, less holidays and absences.
     ''' </summary>
     Public Sub Add_WorkingTimes_to_Res(ByVal Res As Resource, ByVal Calendars As List(Of Calendar), ByVal Holidays As List(Of Absence), ByVal Absences As List(Of Absence), ByVal Connection As OleDbConnection)
-        Dim Reader As OleDbDataReader = Query(Connection, "SELECT Kal_ID FROM Projekte WHERE Kennung = 200 AND ID_Nr = ?", CStr(Res.ID_No))
+        Dim Reader As OleDbDataReader = Query(Connection, "SELECT Kal_ID FROM Projekte WHERE Kennung = 200 AND ID_Nr = ?", Res.ID_No)
         If Reader.Read AndAlso Not IsDBNull(Reader.Item("Kal_ID")) Then
             Dim Kal_ID As Integer = Reader.Item("Kal_ID")
             Res.MainCalendar = If(Calendars.Find(Function(c) c.Kal_ID = Kal_ID), Res.MainCalendar)
